@@ -72,17 +72,14 @@ Public Class claKomunikacnaLinka
             With mvarSerialPort
                 .BaudRate = 9600
                 .DataBits = 8
-                .DiscardNull = False
                 .DtrEnable = False
                 .Encoding = Encoding.Default
                 .Handshake = Handshake.None
                 .NewLine = vbCrLf
                 .Parity = Parity.None
-                .ParityReplace = &H21
                 .PortName = comPortName
                 .ReadBufferSize = 10000
                 .ReadTimeout = 0
-                .ReceivedBytesThreshold = 1
                 .RtsEnable = False
                 .Site = Nothing
                 .StopBits = StopBits.One

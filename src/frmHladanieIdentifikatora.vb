@@ -192,7 +192,23 @@ Public Class frmHladanieIdentifikatora
     End Sub
 
     Private Function ZistiSuhrnnyPopisMdf(ByVal fname As String, ByVal kodIdentifikatora As String) As String
+        Try
+            ' SQL Server's file is attached through SQL Server LocalDB.
+            Using conn As SqlClient.SqlConnection = New SqlClient.SqlConnection(String.Format("Data Source=(LocalDB)\MSSQLLocalDB;AttachDbFilename={0};Integrated Security=True;", fname))
+                conn.Open()
 
+                Using cmd As SqlClient.SqlCommand = New SqlClient.SqlCommand("SELECT suhrnny_popis FROM identifikatory WHERE identifikator=@identifikator", conn)
+                    cmd.Parameters.AddWithValue("@identifikator", kodIdentifikatora)
+                    Using r As SqlClient.SqlDataReader = cmd.ExecuteReader()
+                        ' Only the first matching row is used; a NULL value gives an empty
+                        ' description.
+                        If r.Read() AndAlso r.IsDBNull(0) = False Then Return r.GetValue(0)
+                    End Using
+                End Using
+            End Using
+        Catch ex As Exception
+        End Try
+        ' On any failure the description is empty, but the file is still listed as found.
         Return ""
     End Function
 

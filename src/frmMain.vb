@@ -116,6 +116,14 @@ Public Class frmMain
 
     End Sub
 
+    Private Sub UlozZoznamAdresarov()
+        ' Written the way frmMain_Load reads it: the count, then the folders in list order.
+        main_ini.IniNumeric(SEC_MAIN, KEY_POCET) = lstZoznamAdresarov.Items.Count
+        For I As Integer = 1 To lstZoznamAdresarov.Items.Count
+            main_ini(SEC_MAIN, CStr(I)) = lstZoznamAdresarov.Items(I - 1).ToString
+        Next
+    End Sub
+
     Private Sub btnHladaj_Click(sender As System.Object, e As System.EventArgs) Handles btnHladaj.Click
         If lstZoznamAdresarov.Items.Count = 0 Then
             MsgBox("Nie sú určené žiadne adresáre", MsgBoxStyle.Exclamation)
@@ -227,6 +235,33 @@ Public Class frmMain
 
     Private Sub btnVolbaSeriovejLinky_Click(sender As System.Object, e As System.EventArgs) Handles btnVolbaSeriovejLinky.Click
         ZmenSeriovuLinku(True)
+    End Sub
+
+    ''' <summary>
+    ''' With zobrazitDialog the user is asked for the link; a cancelled dialog leaves everything as
+    ''' it was. The link open so far is then replaced by one made from the stored name.
+    ''' </summary>
+    Private Sub ZmenSeriovuLinku(ByVal zobrazitDialog As Boolean)
+        Dim port As String = main_ini(SEC_MAIN, KEY_NAZOV_PORTU, "")
+        If zobrazitDialog Then
+            Using f As New frmUrcenieSeriovejLinky
+                port = f.Ukaz(port, "Zvoľte komunikačnú linku čítačky identifikátorov")
+            End Using
+            If String.IsNullOrEmpty(port) Then Exit Sub
+            main_ini(SEC_MAIN, KEY_NAZOV_PORTU) = port
+            AktualizujTitulkovyPruzok()
+        End If
+
+        If Not IsNothing(komunikacna_linka) Then komunikacna_linka.Dispose()
+        komunikacna_linka = Nothing
+        If Not String.IsNullOrEmpty(port) Then port = port.Trim
+        If String.IsNullOrEmpty(port) Then Exit Sub
+        Try
+            komunikacna_linka = New claKomunikacnaLinka(port)
+        Catch ex As Exception
+            lblCitanieIdentifikatoraPrompt.Text = ex.Message
+            lblCitanieIdentifikatoraPrompt.ForeColor = Color.Red
+        End Try
     End Sub
 
 End Class
