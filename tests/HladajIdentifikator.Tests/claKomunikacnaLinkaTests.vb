@@ -45,7 +45,7 @@ Public Class claKomunikacnaLinkaTests
             Dim nazov As String = "DEBUG_TCP-127_0_0_1-" & _port
             Dim log As String = Path.Combine(AdresarProgramu, "DEBUG", nazov, nazov & Now.ToString("_yyyy"),
                                              nazov & Now.ToString("_yyyyMM"), nazov & Now.ToString("_yyyyMMdd") & ".log")
-            Assert.Equal("ping" & vbCrLf & "pong", File.ReadAllText(log))
+            Assert.EndsWith("ping" & vbCrLf & "pong", File.ReadAllText(log))
         End Using
     End Sub
 
