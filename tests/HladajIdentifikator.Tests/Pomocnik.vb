@@ -53,7 +53,8 @@ Friend Class StrazcaOkien
         For Each okno As Form In Application.OpenForms.Cast(Of Form).ToList
             If okno.Modal AndAlso okno.Visible AndAlso Not Okna.Contains(okno) Then
                 Okna.Add(okno)
-                If TextSpravy(okno) IsNot Nothing Then Spravy.Add(TextSpravy(okno))
+                Dim sprava As String = TextSpravy(okno)
+                If sprava IsNot Nothing Then Spravy.Add(sprava)
                 okno.BeginInvoke(_akcia, okno)
             End If
         Next
