@@ -114,7 +114,8 @@ Public Class frmHladanieIdentifikatora
             Dim xmlDoc As New XmlDocument
             xmlDoc.Load(fname)
 
-            Dim rootElem As XmlNode = xmlDoc.FirstChild
+            ' The root element, not FirstChild, which is the XML declaration when there is one.
+            Dim rootElem As XmlNode = xmlDoc.DocumentElement
             Dim identifikatoryElem As XmlNode = rootElem.SelectSingleNode("Identifikatory")
             If IsNothing(identifikatoryElem) = False Then
                 For Each identElem As XmlNode In identifikatoryElem.ChildNodes
@@ -225,7 +226,9 @@ Public Class frmHladanieIdentifikatora
     ''' </summary>
     Private Function HladajIdentifikatorBinarne(ByVal wrk As BackgroundWorker, ByVal fname As String) As Boolean
         Dim predchadzajuci_text As String = ""
-        Using fs As New FileStream(fname, FileMode.Open)
+        ' Read access only, sharing writes, so read-only files and files open in another program
+        ' can be scanned.
+        Using fs As New FileStream(fname, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             While fs.Position < fs.Length
                 ' Cancellation is checked once per 100000-byte chunk, so a large file can be
                 ' abandoned partway through.

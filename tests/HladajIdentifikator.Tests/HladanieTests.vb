@@ -50,6 +50,24 @@ Public Class HladanieTests
     End Sub
 
     <Fact>
+    Public Sub Ukaz_CitaSuborSXmlDeklaraciouAjSuborOtvorenyInymProgramom()
+        Dim xml As String = Subor("osoby.dk.xml", "<?xml version=""1.0"" encoding=""utf-8""?>" & vbCrLf &
+            "<Subor><Identifikatory><Identifikator><Kod>" & Kod & "</Kod><Priezvisko>Novák</Priezvisko></Identifikator></Identifikatory></Subor>")
+        Dim az As String = Subor("a.az", AzZm(Kod & " Dvere A"))
+
+        Dim najdene As List(Of frmHladanieIdentifikatora.claNajdenyIdentifikator)
+        ' Another program reads a.az and lets others only read it meanwhile.
+        Using citatel As New FileStream(az, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Using f As New frmHladanieIdentifikatora
+                najdene = f.Ukaz(New List(Of String) From {_koren}, Kod)
+            End Using
+        End Using
+
+        Assert.Equal({az & "| Dvere A", xml & "|Novák"},
+                     najdene.Select(Function(n) n.NazovSuboru & "|" & n.SuhrnnyPopisIdentifikatora).OrderBy(Function(t) t, StringComparer.Ordinal))
+    End Sub
+
+    <Fact>
     Public Sub Hladaj_VOkneVysledkovUkazeNajdeneSuborySPopismi()
         Dim az As String = Subor("a.az", AzZm(Kod & " Dvere A"))
         ZapisIni("[MAIN]", "pocet=1", "1=" & _koren)
