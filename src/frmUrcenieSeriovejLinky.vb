@@ -77,16 +77,16 @@ pokracuj:
         Dim noveMeno = txtNazovKomunikacnejLinky.Text.Trim()
         If String.IsNullOrEmpty(noveMeno) Then
             txtNazovKomunikacnejLinky.Focus()
-            MsgBox(Preloz("Zadajte názov sériovej linky"), CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle))
+            MsgBox(Preloz("Zadajte názov sériovej linky"), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly)
             Exit Sub
         End If
-        Dim printer = (From itm As Object In lstZoznamPortov.Items
-                       Where CStr(itm).ToLower = noveMeno.ToLower).FirstOrDefault
+        Dim najdenyPort = (From itm As Object In lstZoznamPortov.Items
+                           Where CStr(itm).ToLower = noveMeno.ToLower).FirstOrDefault
         ' The name match ignores case. A name not in the list is still accepted on Yes; No or
         ' Cancel keep the dialog open.
-        If IsNothing(printer) Then
+        If IsNothing(najdenyPort) Then
             Dim odpoved = MsgBox(Preloz("Zadaný názov sériovej linky nie je v zozname. Pokračovať?"),  _
-                        CType(MsgBoxStyle.YesNoCancel + MsgBoxStyle.Exclamation + MsgBoxStyle.DefaultButton2, MsgBoxStyle))
+                        MsgBoxStyle.YesNoCancel + MsgBoxStyle.Exclamation + MsgBoxStyle.DefaultButton2)
             If odpoved <> MsgBoxResult.Yes Then
                 txtNazovKomunikacnejLinky.Focus()
                 Exit Sub
