@@ -191,8 +191,7 @@ Public Class claKomunikacnaLinka
 
     Public Property Rs232DtrControl() As Boolean
         Get
-            ' Returns False when there is no serial port.
-            If IsNothing(mvarSerialPort) Then Return Nothing
+            If IsNothing(mvarSerialPort) Then Return False
             Return mvarSerialPort.DtrEnable
         End Get
 
@@ -204,7 +203,7 @@ Public Class claKomunikacnaLinka
 
     Public Property Rs232RtsControl() As Boolean
         Get
-            If IsNothing(mvarSerialPort) Then Return Nothing
+            If IsNothing(mvarSerialPort) Then Return False
             Return mvarSerialPort.RtsEnable
         End Get
         Set(ByVal value As Boolean)
@@ -339,7 +338,7 @@ Public Class claKomunikacnaLinka
                     If IsNothing(mvarSocket) Then Throw New Exception(Preloz("TCP port must be created by parent object"))
                     ' An accepted socket cannot be reopened. If it is still connected, the jump
                     ' simply leaves the method; otherwise an exception is thrown.
-                    If mvarSocket.Connected Then GoTo OdchytajAleboDnesujVrmtaneException
+                    If mvarSocket.Connected Then GoTo Koniec
                     Throw New Exception(Preloz("TCP port must be created by parent object"))
 
 
@@ -356,7 +355,7 @@ Public Class claKomunikacnaLinka
                     End If
 
                     mvarSocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
-                    mvarSocket.BeginConnect(mvarRemoteHostAleboIpAdresa, CType(mvarRemoteTcpPort, Integer), AddressOf SocketConnectCallback, Nothing)
+                    mvarSocket.BeginConnect(mvarRemoteHostAleboIpAdresa, mvarRemoteTcpPort, AddressOf SocketConnectCallback, Nothing)
 
                     Dim myStopWatch As New Stopwatch
                     myStopWatch.Start()
@@ -391,7 +390,7 @@ Public Class claKomunikacnaLinka
             DebugLogZapis(ex.Message, True)
             Throw ex
         End Try
-OdchytajAleboDnesujVrmtaneException:
+Koniec:
     End Sub
 
     Private Sub SocketConnectCallback(ByVal ar As IAsyncResult)
@@ -633,7 +632,7 @@ retry:
                     If posLf >= 0 Then
                         Dim sprava$
                         sprava = buff.Substring(0, posLf)
-                        buff = buff.Substring(posLf + 2)
+                        buff = buff.Substring(posLf + vbCrLf.Length)
                         com = "feff" & "?="
                         ' The reply is searched case-insensitively for "@" followed by com
                         ' anywhere in the complete lines; text before it, such as an echo, is
