@@ -9,7 +9,7 @@ Public Class frmHladanieIdentifikatora
     Private _najdene_identifikatory As New List(Of claNajdenyIdentifikator)
     Private _zoznam_adresarov_na_hladanie As New List(Of String)
     Private _kod_identifikatora_na_hladanie As String
-    Private _existuje_nejaky_vysledok As Boolean = False
+    Private _hladanie_skoncene As Boolean = False
 
     Private _text_na_zobrazenie_synclock As New Object
     Private _text_na_zobrazenie As String = ""
@@ -30,7 +30,7 @@ Public Class frmHladanieIdentifikatora
     Private Sub Me_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Set only by RunWorkerCompleted, so a finished search closes without asking. Any answer
         ' but Yes (No is the default button) keeps the dialog open.
-        If _existuje_nejaky_vysledok = False Then
+        If _hladanie_skoncene = False Then
             If MsgBox("Prerušiť hľadanie identifikátora?", MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2) <> MsgBoxResult.Yes Then
                 e.Cancel = True
                 Exit Sub
@@ -174,8 +174,7 @@ Public Class frmHladanieIdentifikatora
                         ' of that value, untrimmed, is the description. Example: code "AB12" and
                         ' value "AB12 X" give " X".
                         If t.StartsWith(kodIdentifikatora, StringComparison.OrdinalIgnoreCase) Then
-                            t = t.Substring(kodIdentifikatora.Length)
-                            Return t
+                            Return t.Substring(kodIdentifikatora.Length)
                         End If
                     End If
                 Next
@@ -339,7 +338,7 @@ Public Class frmHladanieIdentifikatora
 
     Private Sub wrkHladanie_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles wrkHladanie.RunWorkerCompleted
         ' Marks a normal finish so that closing does not ask for confirmation.
-        _existuje_nejaky_vysledok = True
+        _hladanie_skoncene = True
         Close()
     End Sub
 
