@@ -309,9 +309,7 @@ Public Class frmReport1_0
                                         ' data URI type.
                                         resized_bmp.Save(ms3, ImageFormat.Jpeg)
                                         ms3.Flush()
-                                        Dim pic_file_resized_bytes() As Byte = Nothing
-                                        pic_file_resized_bytes = ms3.ToArray
-                                        pic_base64 = Convert.ToBase64String(pic_file_resized_bytes)
+                                        pic_base64 = Convert.ToBase64String(ms3.ToArray)
                                         If pic_base64.Length >= 32768 Then
                                             'musim zmensit
                                             sirka_px = CInt(sirka_px * 0.99)
